@@ -6,7 +6,10 @@
  * sets errno to an ERROR_* value, which .NET hands on as Marshal.GetLastWin32Error().
  */
 #include <errno.h>
+#include <math.h>
+#include <stddef.h>
 #include <stdint.h>
+#include <stdio.h>
 #include <string.h>
 
 #define ERROR_NO_AVAILABLE_SAMPS ((int)0xE0000001)
@@ -16,18 +19,114 @@
 /* The stand-in's own figures */
 #define CARD_COUNT 2
 #define USB_SPEED_HIGH 2
+#define CODE_COUNT 65536
+#define CODE_MAX 32767
+#define CODE_MIN (-32768)
+#define RESOLUTION_BITS 16
+#define TRIG_LVL_BITS 8
+#define TIMER_BASE 80000000.0
+#define AI_CHANNELS 16
+#define AI_RANGES 4
+#define AI_DEPTH 8192
+#define AI_MAX_RATE 500000.0
+#define AI_MIN_RATE 1.0
+#define AI_DEFAULT_RATE 10000.0
+#define AI_DEFAULT_SAMPS 1024
+#define AO_CHANNELS 2
+#define AO_DEPTH 8192
+#define AO_MAX_VOLTS 10.0
+
+static const double ai_max_volts[AI_RANGES] = { 10.0, 5.0, 2.0, 1.0 };
+
+/* Values of the src/ constants that the stand-in acts on */
+enum { MODE_ONE_DEMAND = 0, MODE_FINITE = 2, MODE_CONTINUOUS = 3 };
+enum { SIGNAL_AI, SIGNAL_0V, SIGNAL_4D096V, SIGNAL_N4D096V, SIGNAL_AO0, SIGNAL_NAO0, SIGNAL_AO1, SIGNAL_NAO1 };
+enum { TASK_NONE, TASK_INIT, TASK_RUNNING };
+
+/* The structures of src/, field for field */
+typedef struct {
+    uint32_t nChannel, nSampleRange, nRefGround, nReserved[3];
+} AI_CH_PARAM;
+
+typedef struct {
+    uint32_t nSampChanCount;
+    AI_CH_PARAM CHParam[AI_CHANNELS];
+    uint32_t nSampleSignal, nReserved0, nReserved1, nSampleMode, nSampsPerChan;
+    double fSampleRate;
+    uint32_t nClockSource, bClockOutput, nReserved2, nReserved3;
+    uint32_t bDTriggerEn, nDTriggerDir, bATriggerEn, nATriggerDir, nATrigChannel;
+    float fTriggerLevel;
+    uint32_t nTriggerSens, nDelaySamps, nReserved4[6];
+} AI_PARAM;
+
+/* USB3102A_AI_MAIN_INFO and USB3102A_AO_MAIN_INFO */
+typedef struct {
+    uint32_t nChannelCount, nSampRangeCount, nSampGainCount, nCouplingCount, nImpedanceCount;
+    uint32_t nDepthOfMemory, nSampResolution, nSampCodeCount, nTrigLvlResolution, nTrigLvlCodeCount;
+    uint32_t nReserved[4];
+} MAIN_INFO;
+
+/* USB3102A_AI_SAMP_RATE_INFO, which the AO calls take too */
+typedef struct {
+    double fMaxRate, fMinRate, fTimerBase;
+    uint32_t nDivideMode, nRateType, nReserved[2];
+} RATE_INFO;
+
+/* USB3102A_AI_STATUS and USB3102A_AO_STATUS */
+typedef struct {
+    uint32_t bTaskDone, bTriggered, nTaskState, nAvailSampsPerChan, nMaxAvailSampsPerChan, nBufSampsPerChan;
+    uint64_t nSampsPerChanAcquired;
+    uint32_t nHardFlowCnt, nSoftFlowCnt, nInitTaskCnt, nReleaseTaskCnt, nStartTaskCnt, nStopTaskCnt;
+    uint32_t nTransRate, nReserved[5];
+} STATUS;
+
+/* USB3102A_AI_VOLT_RANGE_INFO and USB3102A_AO_VOLT_RANGE_INFO */
+typedef struct {
+    uint32_t nSampleRange, nReserved0;
+    double fMaxVolt, fMinVolt, fAmplitude, fHalfOfAmp, fCodeWidth, fOffsetVolt, fOffsetCode;
+    char strDesc[16];
+    uint32_t nPolarity, nCodeCount;
+    int32_t nMaxCode, nMinCode;
+    uint32_t nReserved[4];
+} RANGE_INFO;
+
+/* The run of an AI or AO task */
+typedef struct {
+    int init, started, triggered;
+    uint32_t samps;  /* AI: samples per channel read; AO: samples per channel buffered */
+    uint64_t played; /* AO: samples per channel output */
+    uint32_t nInit, nStart, nStop, nRelease;
+} task;
 
 typedef struct {
     int open;
     uint32_t phys;
+    AI_PARAM ai_saved;
+    /* From here on, all is cleared when the card is opened. */
+    task ai;
+    AI_PARAM ai_param;
+    int16_t ao_out[AO_CHANNELS];
 } card;
 
 static card cards[CARD_COUNT];
 
+static void ai_defaults(AI_PARAM *p)
+{
+    memset(p, 0, sizeof *p);
+    p->nSampChanCount = 1;
+    for (uint32_t i = 0; i < AI_CHANNELS; i++)
+        p->CHParam[i].nChannel = i;
+    p->nSampleMode = MODE_FINITE;
+    p->nSampsPerChan = AI_DEFAULT_SAMPS;
+    p->fSampleRate = AI_DEFAULT_RATE;
+}
+
 __attribute__((constructor)) static void cards_init(void)
 {
-    for (uint32_t i = 0; i < CARD_COUNT; i++)
+    for (uint32_t i = 0; i < CARD_COUNT; i++) {
         cards[i].phys = i;
+        ai_defaults(&cards[i].ai_saved);
+    }
 }
 
 static int fail(int err)
@@ -54,6 +153,8 @@ void *USB3102A_DEV_Create(uint32_t nDeviceIdx, int32_t bUsePhysIdx)
 {
     for (uint32_t i = 0; i < CARD_COUNT; i++)
         if ((bUsePhysIdx ? cards[i].phys : i) == nDeviceIdx) {
+            if (!cards[i].open)
+                memset(&cards[i].ai, 0, sizeof(card) - offsetof(card, ai));
             cards[i].open = 1;
             return &cards[i];
         }
@@ -85,5 +186,352 @@ int USB3102A_DEV_Release(void *hDevice)
 {
     CARD(hDevice);
     c->open = 0;
+    return 1;
+}
+
+/* ---- ranges, codes and scaling ---- */
+
+static void range_info(RANGE_INFO *r, uint32_t range, double max)
+{
+    memset(r, 0, sizeof *r);
+    r->nSampleRange = range;
+    r->fMaxVolt = r->fHalfOfAmp = max;
+    r->fMinVolt = -max;
+    r->fAmplitude = 2 * max;
+    r->fCodeWidth = 2 * max / CODE_COUNT;
+    snprintf(r->strDesc, sizeof r->strDesc, "+/-%dV", (int)max);
+    r->nCodeCount = CODE_COUNT;
+    r->nMaxCode = CODE_MAX;
+    r->nMinCode = CODE_MIN;
+}
+
+static int16_t volt_code(const RANGE_INFO *r, double volt)
+{
+    double code = round((volt - r->fOffsetVolt) / r->fCodeWidth + r->fOffsetCode);
+    return (int16_t)(code > r->nMaxCode ? r->nMaxCode : code < r->nMinCode ? r->nMinCode : code);
+}
+
+static double code_volt(const RANGE_INFO *r, int16_t code)
+{
+    return (code - r->fOffsetCode) * r->fCodeWidth + r->fOffsetVolt;
+}
+
+/* Scales n samples between volts and codes, in the direction that to_volts tells. */
+static int scale(const RANGE_INFO *r, double *volts, int16_t *codes, uint32_t n, uint32_t *pScaled, int to_volts)
+{
+    for (uint32_t i = 0; i < n; i++) {
+        if (to_volts)
+            volts[i] = code_volt(r, codes[i]);
+        else
+            codes[i] = volt_code(r, volts[i]);
+    }
+    *pScaled = n;
+    return 1;
+}
+
+static void main_info(MAIN_INFO *m, uint32_t channels, uint32_t ranges, uint32_t depth)
+{
+    memset(m, 0, sizeof *m);
+    m->nChannelCount = channels;
+    m->nSampRangeCount = ranges;
+    m->nSampGainCount = m->nCouplingCount = m->nImpedanceCount = 1;
+    m->nDepthOfMemory = depth;
+    m->nSampResolution = RESOLUTION_BITS;
+    m->nSampCodeCount = CODE_COUNT;
+    m->nTrigLvlResolution = TRIG_LVL_BITS;
+    m->nTrigLvlCodeCount = 1 << TRIG_LVL_BITS;
+}
+
+static void rate_info(RATE_INFO *r, double max, double min)
+{
+    memset(r, 0, sizeof *r);
+    r->fMaxRate = max;
+    r->fMinRate = min;
+    r->fTimerBase = TIMER_BASE;
+}
+
+/* ---- what AI and AO tasks share ---- */
+
+/* Checks one parameter field; with fix set, puts a bad field to the given value instead. */
+#define CHECK(ok, field, value) \
+    if (!(ok)) { if (!fix) return ERROR_TASK_FAIL; field = value; }
+
+static int check_rate(double *rate, double min, double max, int fix)
+{
+    if (*rate >= min && *rate <= max)
+        return 0;
+    if (!fix)
+        return ERROR_RATE_OVER_RANGE;
+    *rate = *rate < min ? min : max;
+    return 0;
+}
+
+static int task_init(task *t, int err)
+{
+    if (err)
+        return fail(err);
+    t->init = 1;
+    t->started = t->triggered = 0;
+    t->samps = 0;
+    t->nInit++;
+    return 1;
+}
+
+static int task_start(task *t, int trigger_en)
+{
+    if (!t->init)
+        return fail(ERROR_TASK_FAIL);
+    t->started = 1;
+    t->triggered = !trigger_en;
+    t->nStart++;
+    return 1;
+}
+
+static int task_trigger(task *t)
+{
+    if (!t->started)
+        return fail(ERROR_TASK_FAIL);
+    t->triggered = 1;
+    return 1;
+}
+
+static int task_done(const task *t, uint32_t mode)
+{
+    return t->triggered && mode == MODE_FINITE;
+}
+
+static int task_wait(const task *t, uint32_t mode)
+{
+    return task_done(t, mode) ? 1 : fail(ERROR_TASK_FAIL);
+}
+
+static int task_end(task *t, int release)
+{
+    if (!t->init)
+        return fail(ERROR_TASK_FAIL);
+    t->started = t->triggered = 0;
+    if (release) {
+        t->init = 0;
+        t->nRelease++;
+    } else {
+        t->nStop++;
+    }
+    return 1;
+}
+
+static int task_status(const task *t, uint32_t mode, uint32_t avail, uint32_t buf, uint64_t acquired, STATUS *s)
+{
+    memset(s, 0, sizeof *s);
+    s->bTaskDone = task_done(t, mode);
+    s->bTriggered = t->triggered;
+    s->nTaskState = t->started ? TASK_RUNNING : t->init ? TASK_INIT : TASK_NONE;
+    s->nAvailSampsPerChan = avail;
+    s->nMaxAvailSampsPerChan = s->nBufSampsPerChan = buf;
+    s->nSampsPerChanAcquired = acquired;
+    s->nInitTaskCnt = t->nInit;
+    s->nReleaseTaskCnt = t->nRelease;
+    s->nStartTaskCnt = t->nStart;
+    s->nStopTaskCnt = t->nStop;
+    return 1;
+}
+
+/* ---- analog input ---- */
+
+static int ai_check(AI_PARAM *p, int fix)
+{
+    CHECK(p->nSampChanCount >= 1 && p->nSampChanCount <= AI_CHANNELS, p->nSampChanCount,
+          p->nSampChanCount ? AI_CHANNELS : 1);
+    for (uint32_t i = 0; i < p->nSampChanCount; i++) {
+        CHECK(p->CHParam[i].nChannel < AI_CHANNELS, p->CHParam[i].nChannel, AI_CHANNELS - 1);
+        CHECK(p->CHParam[i].nSampleRange < AI_RANGES, p->CHParam[i].nSampleRange, 0);
+    }
+    CHECK(p->nSampleSignal <= SIGNAL_NAO1, p->nSampleSignal, SIGNAL_AI);
+    CHECK(p->nSampleMode == MODE_ONE_DEMAND || p->nSampleMode == MODE_FINITE || p->nSampleMode == MODE_CONTINUOUS,
+          p->nSampleMode, MODE_FINITE);
+    CHECK(p->nSampleMode < MODE_FINITE || p->nSampsPerChan >= 1, p->nSampsPerChan, 1);
+    return p->nSampleMode == MODE_ONE_DEMAND ? 0 : check_rate(&p->fSampleRate, AI_MIN_RATE, AI_MAX_RATE, fix);
+}
+
+/* Samples per channel that a read can take now. */
+static uint32_t ai_avail(const card *c)
+{
+    if (!c->ai.init)
+        return 0;
+    if (c->ai_param.nSampleMode == MODE_ONE_DEMAND)
+        return 1;
+    if (!c->ai.triggered)
+        return 0;
+    return c->ai_param.nSampsPerChan - (c->ai_param.nSampleMode == MODE_FINITE ? c->ai.samps : 0);
+}
+
+/* The voltage of a sample signal: the input pins are 0 V, nothing being wired to them. */
+static double signal_volt(const card *c, uint32_t signal)
+{
+    RANGE_INFO ao;
+    range_info(&ao, 0, AO_MAX_VOLTS);
+    switch (signal) {
+    case SIGNAL_4D096V: return 4.096;
+    case SIGNAL_N4D096V: return -4.096;
+    case SIGNAL_AO0: return code_volt(&ao, c->ao_out[0]);
+    case SIGNAL_NAO0: return -code_volt(&ao, c->ao_out[0]);
+    case SIGNAL_AO1: return code_volt(&ao, c->ao_out[1]);
+    case SIGNAL_NAO1: return -code_volt(&ao, c->ao_out[1]);
+    default: return 0.0;
+    }
+}
+
+/* Reads up to n samples per channel, interleaved by channel, as volts or as codes. */
+static int ai_read(card *c, double *volts, int16_t *codes, uint32_t n, uint32_t *pRead, uint32_t *pAvail)
+{
+    const AI_PARAM *p = &c->ai_param;
+    uint32_t chans = p->nSampChanCount, avail = ai_avail(c);
+    if (n > avail)
+        n = avail;
+    for (uint32_t ch = 0; ch < chans; ch++) {
+        RANGE_INFO r;
+        range_info(&r, p->CHParam[ch].nSampleRange, ai_max_volts[p->CHParam[ch].nSampleRange]);
+        int16_t code = volt_code(&r, signal_volt(c, p->nSampleSignal));
+        for (uint32_t i = 0; i < n; i++) {
+            if (volts)
+                volts[i * chans + ch] = code_volt(&r, code);
+            else
+                codes[i * chans + ch] = code;
+        }
+    }
+    c->ai.samps += n;
+    *pRead = n;
+    *pAvail = ai_avail(c);
+    if (!c->ai.init)
+        return fail(ERROR_TASK_FAIL);
+    return n ? 1 : fail(ERROR_NO_AVAILABLE_SAMPS);
+}
+
+int USB3102A_AI_InitTask(void *hDevice, AI_PARAM *pAIParam, void **pSampEvent)
+{
+    CARD(hDevice);
+    (void)pSampEvent; /* no event objects here: the task is polled */
+    int err = ai_check(pAIParam, 0);
+    if (!err)
+        c->ai_param = *pAIParam;
+    return task_init(&c->ai, err);
+}
+
+int USB3102A_AI_StartTask(void *hDevice)
+{
+    CARD(hDevice);
+    return task_start(&c->ai, c->ai_param.bDTriggerEn || c->ai_param.bATriggerEn);
+}
+
+int USB3102A_AI_SendSoftTrig(void *hDevice)
+{
+    CARD(hDevice);
+    return task_trigger(&c->ai);
+}
+
+int USB3102A_AI_GetStatus(void *hDevice, STATUS *pAIStatus)
+{
+    CARD(hDevice);
+    uint32_t avail = ai_avail(c);
+    return task_status(&c->ai, c->ai_param.nSampleMode, avail, c->ai_param.nSampsPerChan, c->ai.samps + avail, pAIStatus);
+}
+
+int USB3102A_AI_WaitUntilTaskDone(void *hDevice, double fTimeout)
+{
+    CARD(hDevice);
+    (void)fTimeout; /* the stand-in's tasks never become done later: it answers at once */
+    return task_wait(&c->ai, c->ai_param.nSampleMode);
+}
+
+int USB3102A_AI_ReadAnalog(void *hDevice, double *fAnlgArray, uint32_t nReadSampsPerChan,
+                           uint32_t *pSampsPerChanRead, uint32_t *pAvailSampsPerChan, double fTimeout)
+{
+    CARD(hDevice);
+    (void)fTimeout;
+    return ai_read(c, fAnlgArray, NULL, nReadSampsPerChan, pSampsPerChanRead, pAvailSampsPerChan);
+}
+
+int USB3102A_AI_ReadBinary(void *hDevice, int16_t *nBinArray, uint32_t nReadSampsPerChan,
+                           uint32_t *pSampsPerChanRead, uint32_t *pAvailSampsPerChan, double fTimeout)
+{
+    CARD(hDevice);
+    (void)fTimeout;
+    return ai_read(c, NULL, nBinArray, nReadSampsPerChan, pSampsPerChanRead, pAvailSampsPerChan);
+}
+
+int USB3102A_AI_StopTask(void *hDevice)
+{
+    CARD(hDevice);
+    return task_end(&c->ai, 0);
+}
+
+int USB3102A_AI_ReleaseTask(void *hDevice)
+{
+    CARD(hDevice);
+    return task_end(&c->ai, 1);
+}
+
+int USB3102A_AI_GetMainInfo(void *hDevice, MAIN_INFO *pMainInfo)
+{
+    CARD(hDevice);
+    main_info(pMainInfo, AI_CHANNELS, AI_RANGES, AI_DEPTH);
+    return 1;
+}
+
+int USB3102A_AI_GetVoltRangeInfo(void *hDevice, uint32_t nChannel, uint32_t nSampleRange, RANGE_INFO *pRangeInfo)
+{
+    CARD(hDevice);
+    if (nChannel >= AI_CHANNELS || nSampleRange >= AI_RANGES)
+        return fail(ERROR_TASK_FAIL);
+    range_info(pRangeInfo, nSampleRange, ai_max_volts[nSampleRange]);
+    return 1;
+}
+
+int USB3102A_AI_GetRateInfo(void *hDevice, RATE_INFO *pRateInfo)
+{
+    CARD(hDevice);
+    rate_info(pRateInfo, AI_MAX_RATE, AI_MIN_RATE);
+    return 1;
+}
+
+/* pGainInfo: the card has a single gain, so there is nothing in it to apply. */
+int USB3102A_AI_ScaleBinToVolt(RANGE_INFO *pRangeInfo, void *pGainInfo, double *fVoltArray, int16_t *nBinArray,
+                               uint32_t nScaleSamps, uint32_t *pSampsScaled)
+{
+    (void)pGainInfo;
+    return scale(pRangeInfo, fVoltArray, nBinArray, nScaleSamps, pSampsScaled, 1);
+}
+
+int USB3102A_AI_ScaleVoltToBin(RANGE_INFO *pRangeInfo, void *pGainInfo, int16_t *nBinArray, double *fVoltArray,
+                               uint32_t nScaleSamps, uint32_t *pSampsScaled)
+{
+    (void)pGainInfo;
+    return scale(pRangeInfo, fVoltArray, nBinArray, nScaleSamps, pSampsScaled, 0);
+}
+
+int USB3102A_AI_VerifyParam(void *hDevice, AI_PARAM *pAIParam)
+{
+    CARD(hDevice);
+    return !ai_check(pAIParam, 1);
+}
+
+int USB3102A_AI_LoadParam(void *hDevice, AI_PARAM *pAIParam)
+{
+    CARD(hDevice);
+    *pAIParam = c->ai_saved;
+    return 1;
+}
+
+int USB3102A_AI_SaveParam(void *hDevice, AI_PARAM *pAIParam)
+{
+    CARD(hDevice);
+    c->ai_saved = *pAIParam;
+    return 1;
+}
+
+int USB3102A_AI_ResetParam(void *hDevice, AI_PARAM *pAIParam)
+{
+    CARD(hDevice);
+    ai_defaults(&c->ai_saved);
+    *pAIParam = c->ai_saved;
     return 1;
 }

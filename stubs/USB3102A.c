@@ -30,11 +30,14 @@
 #define AI_DEPTH 8192
 #define AI_MAX_RATE 500000.0
 #define AI_MIN_RATE 1.0
-#define AI_DEFAULT_RATE 10000.0
-#define AI_DEFAULT_SAMPS 1024
 #define AO_CHANNELS 2
+#define AO_RANGES 1
 #define AO_DEPTH 8192
+#define AO_MAX_RATE 1000000.0
+#define AO_MIN_RATE 1.0
 #define AO_MAX_VOLTS 10.0
+#define DEFAULT_RATE 10000.0
+#define DEFAULT_SAMPS 1024
 
 static const double ai_max_volts[AI_RANGES] = { 10.0, 5.0, 2.0, 1.0 };
 
@@ -58,6 +61,18 @@ typedef struct {
     float fTriggerLevel;
     uint32_t nTriggerSens, nDelaySamps, nReserved4[6];
 } AI_PARAM;
+
+typedef struct {
+    uint32_t bChannelEn, nSampleRange, nReserved[4];
+} AO_CH_PARAM;
+
+typedef struct {
+    AO_CH_PARAM CHParam[AO_CHANNELS];
+    uint32_t nSampleMode, nSampsPerChan;
+    double fSampleRate;
+    uint32_t nClockSource, bClockOutput, bRegenModeEn, nReserved0;
+    uint32_t bDTriggerEn, nDTriggerDir, nTriggerSens, nDelaySamps, nReserved[6];
+} AO_PARAM;
 
 /* USB3102A_AI_MAIN_INFO and USB3102A_AO_MAIN_INFO */
 typedef struct {
@@ -102,10 +117,13 @@ typedef struct {
     int open;
     uint32_t phys;
     AI_PARAM ai_saved;
+    AO_PARAM ao_saved;
     /* From here on, all is cleared when the card is opened. */
-    task ai;
+    task ai, ao;
     AI_PARAM ai_param;
-    int16_t ao_out[AO_CHANNELS];
+    AO_PARAM ao_param;
+    int16_t ao_out[AO_CHANNELS];  /* the present outputs */
+    int16_t ao_last[AO_CHANNELS]; /* the last sample written to each output */
 } card;
 
 static card cards[CARD_COUNT];
@@ -117,8 +135,17 @@ static void ai_defaults(AI_PARAM *p)
     for (uint32_t i = 0; i < AI_CHANNELS; i++)
         p->CHParam[i].nChannel = i;
     p->nSampleMode = MODE_FINITE;
-    p->nSampsPerChan = AI_DEFAULT_SAMPS;
-    p->fSampleRate = AI_DEFAULT_RATE;
+    p->nSampsPerChan = DEFAULT_SAMPS;
+    p->fSampleRate = DEFAULT_RATE;
+}
+
+static void ao_defaults(AO_PARAM *p)
+{
+    memset(p, 0, sizeof *p);
+    p->CHParam[0].bChannelEn = 1;
+    p->nSampleMode = MODE_FINITE;
+    p->nSampsPerChan = DEFAULT_SAMPS;
+    p->fSampleRate = DEFAULT_RATE;
 }
 
 __attribute__((constructor)) static void cards_init(void)
@@ -126,6 +153,7 @@ __attribute__((constructor)) static void cards_init(void)
     for (uint32_t i = 0; i < CARD_COUNT; i++) {
         cards[i].phys = i;
         ai_defaults(&cards[i].ai_saved);
+        ao_defaults(&cards[i].ao_saved);
     }
 }
 
@@ -191,18 +219,14 @@ int USB3102A_DEV_Release(void *hDevice)
 
 /* ---- ranges, codes and scaling ---- */
 
-static void range_info(RANGE_INFO *r, uint32_t range, double max)
+/* A bipolar range of +/-max volts. */
+static RANGE_INFO range_info(uint32_t range, double max)
 {
-    memset(r, 0, sizeof *r);
-    r->nSampleRange = range;
-    r->fMaxVolt = r->fHalfOfAmp = max;
-    r->fMinVolt = -max;
-    r->fAmplitude = 2 * max;
-    r->fCodeWidth = 2 * max / CODE_COUNT;
-    snprintf(r->strDesc, sizeof r->strDesc, "+/-%dV", (int)max);
-    r->nCodeCount = CODE_COUNT;
-    r->nMaxCode = CODE_MAX;
-    r->nMinCode = CODE_MIN;
+    RANGE_INFO r = { .nSampleRange = range, .fMaxVolt = max, .fMinVolt = -max, .fAmplitude = 2 * max,
+                     .fHalfOfAmp = max, .fCodeWidth = 2 * max / CODE_COUNT, .nCodeCount = CODE_COUNT,
+                     .nMaxCode = CODE_MAX, .nMinCode = CODE_MIN };
+    snprintf(r.strDesc, sizeof r.strDesc, "+/-%dV", (int)max);
+    return r;
 }
 
 static int16_t volt_code(const RANGE_INFO *r, double volt)
@@ -273,6 +297,7 @@ static int task_init(task *t, int err)
     t->init = 1;
     t->started = t->triggered = 0;
     t->samps = 0;
+    t->played = 0;
     t->nInit++;
     return 1;
 }
@@ -367,8 +392,7 @@ static uint32_t ai_avail(const card *c)
 /* The voltage of a sample signal: the input pins are 0 V, nothing being wired to them. */
 static double signal_volt(const card *c, uint32_t signal)
 {
-    RANGE_INFO ao;
-    range_info(&ao, 0, AO_MAX_VOLTS);
+    RANGE_INFO ao = range_info(0, AO_MAX_VOLTS);
     switch (signal) {
     case SIGNAL_4D096V: return 4.096;
     case SIGNAL_N4D096V: return -4.096;
@@ -388,8 +412,7 @@ static int ai_read(card *c, double *volts, int16_t *codes, uint32_t n, uint32_t 
     if (n > avail)
         n = avail;
     for (uint32_t ch = 0; ch < chans; ch++) {
-        RANGE_INFO r;
-        range_info(&r, p->CHParam[ch].nSampleRange, ai_max_volts[p->CHParam[ch].nSampleRange]);
+        RANGE_INFO r = range_info(p->CHParam[ch].nSampleRange, ai_max_volts[p->CHParam[ch].nSampleRange]);
         int16_t code = volt_code(&r, signal_volt(c, p->nSampleSignal));
         for (uint32_t i = 0; i < n; i++) {
             if (volts)
@@ -482,7 +505,7 @@ int USB3102A_AI_GetVoltRangeInfo(void *hDevice, uint32_t nChannel, uint32_t nSam
     CARD(hDevice);
     if (nChannel >= AI_CHANNELS || nSampleRange >= AI_RANGES)
         return fail(ERROR_TASK_FAIL);
-    range_info(pRangeInfo, nSampleRange, ai_max_volts[nSampleRange]);
+    *pRangeInfo = range_info(nSampleRange, ai_max_volts[nSampleRange]);
     return 1;
 }
 
@@ -533,5 +556,204 @@ int USB3102A_AI_ResetParam(void *hDevice, AI_PARAM *pAIParam)
     CARD(hDevice);
     ai_defaults(&c->ai_saved);
     *pAIParam = c->ai_saved;
+    return 1;
+}
+
+/* ---- analog output ---- */
+
+static int ao_check(AO_PARAM *p, int fix)
+{
+    CHECK(p->CHParam[0].bChannelEn || p->CHParam[1].bChannelEn, p->CHParam[0].bChannelEn, 1);
+    for (int ch = 0; ch < AO_CHANNELS; ch++)
+        CHECK(p->CHParam[ch].nSampleRange < AO_RANGES, p->CHParam[ch].nSampleRange, 0);
+    CHECK(p->nSampleMode <= MODE_CONTINUOUS, p->nSampleMode, MODE_FINITE);
+    CHECK(p->nSampleMode < MODE_FINITE || p->nSampsPerChan >= 1, p->nSampsPerChan, 1);
+    return p->nSampleMode == MODE_ONE_DEMAND ? 0 : check_rate(&p->fSampleRate, AO_MIN_RATE, AO_MAX_RATE, fix);
+}
+
+/* Samples per channel that the output buffer can still take: one in the single-point modes. */
+static uint32_t ao_space(const card *c)
+{
+    if (!c->ao.init)
+        return 0;
+    return (c->ao_param.nSampleMode < MODE_FINITE ? 1 : c->ao_param.nSampsPerChan) - c->ao.samps;
+}
+
+/* Outputs the buffered samples once the task may: each enabled output ends on its last sample. */
+static void ao_play(card *c)
+{
+    if (!c->ao.samps || (c->ao_param.nSampleMode != MODE_ONE_DEMAND && !c->ao.triggered))
+        return;
+    for (int ch = 0; ch < AO_CHANNELS; ch++)
+        if (c->ao_param.CHParam[ch].bChannelEn)
+            c->ao_out[ch] = c->ao_last[ch];
+    c->ao.played += c->ao.samps;
+    c->ao.samps = 0;
+}
+
+/* Writes up to n samples per channel, interleaved over the enabled channels, as volts or as codes. */
+static int ao_write(card *c, const double *volts, const int16_t *codes, uint32_t n, uint32_t *pWritten, uint32_t *pAvail)
+{
+    RANGE_INFO r = range_info(0, AO_MAX_VOLTS);
+    uint32_t k = 0;
+    if (n > ao_space(c))
+        n = ao_space(c);
+    for (uint32_t i = 0; i < n; i++)
+        for (int ch = 0; ch < AO_CHANNELS; ch++)
+            if (c->ao_param.CHParam[ch].bChannelEn) {
+                c->ao_last[ch] = volts ? volt_code(&r, volts[k]) : codes[k];
+                k++;
+            }
+    c->ao.samps += n;
+    ao_play(c);
+    *pWritten = n;
+    *pAvail = ao_space(c);
+    if (!c->ao.init)
+        return fail(ERROR_TASK_FAIL);
+    return n ? 1 : fail(ERROR_NO_AVAILABLE_SAMPS);
+}
+
+int USB3102A_AO_InitTask(void *hDevice, AO_PARAM *pAOParam, void **pSampEvent)
+{
+    CARD(hDevice);
+    (void)pSampEvent;
+    int err = ao_check(pAOParam, 0);
+    if (!err)
+        c->ao_param = *pAOParam;
+    return task_init(&c->ao, err);
+}
+
+int USB3102A_AO_StartTask(void *hDevice)
+{
+    CARD(hDevice);
+    int ok = task_start(&c->ao, c->ao_param.bDTriggerEn);
+    ao_play(c);
+    return ok;
+}
+
+int USB3102A_AO_SendSoftTrig(void *hDevice)
+{
+    CARD(hDevice);
+    int ok = task_trigger(&c->ao);
+    ao_play(c);
+    return ok;
+}
+
+int USB3102A_AO_GetStatus(void *hDevice, STATUS *pAOStatus)
+{
+    CARD(hDevice);
+    return task_status(&c->ao, c->ao_param.nSampleMode, ao_space(c), c->ao_param.nSampsPerChan, c->ao.played, pAOStatus);
+}
+
+int USB3102A_AO_WaitUntilTaskDone(void *hDevice, double fTimeout)
+{
+    CARD(hDevice);
+    (void)fTimeout;
+    return task_wait(&c->ao, c->ao_param.nSampleMode);
+}
+
+int USB3102A_AO_WriteAnalog(void *hDevice, double *fAnlgArray, uint32_t nWriteSampsPerChan,
+                            uint32_t *pSampsPerChanWritten, uint32_t *pAvailSampsPerChan, double fTimeout)
+{
+    CARD(hDevice);
+    (void)fTimeout;
+    return ao_write(c, fAnlgArray, NULL, nWriteSampsPerChan, pSampsPerChanWritten, pAvailSampsPerChan);
+}
+
+int USB3102A_AO_WriteBinary(void *hDevice, int16_t *nBinArray, uint32_t nWriteSampsPerChan,
+                            uint32_t *pSampsPerChanWritten, uint32_t *pAvailSampsPerChan, double fTimeout)
+{
+    CARD(hDevice);
+    (void)fTimeout;
+    return ao_write(c, NULL, nBinArray, nWriteSampsPerChan, pSampsPerChanWritten, pAvailSampsPerChan);
+}
+
+int USB3102A_AO_ReadbackAnalog(void *hDevice, double *fAnlgArray)
+{
+    CARD(hDevice);
+    RANGE_INFO r = range_info(0, AO_MAX_VOLTS);
+    uint32_t n;
+    return scale(&r, fAnlgArray, c->ao_out, AO_CHANNELS, &n, 1);
+}
+
+int USB3102A_AO_ReadbackBinary(void *hDevice, int16_t *nBinArray)
+{
+    CARD(hDevice);
+    memcpy(nBinArray, c->ao_out, sizeof c->ao_out);
+    return 1;
+}
+
+int USB3102A_AO_StopTask(void *hDevice)
+{
+    CARD(hDevice);
+    return task_end(&c->ao, 0);
+}
+
+int USB3102A_AO_ReleaseTask(void *hDevice)
+{
+    CARD(hDevice);
+    return task_end(&c->ao, 1);
+}
+
+int USB3102A_AO_GetMainInfo(void *hDevice, MAIN_INFO *pMainInfo)
+{
+    CARD(hDevice);
+    main_info(pMainInfo, AO_CHANNELS, AO_RANGES, AO_DEPTH);
+    return 1;
+}
+
+int USB3102A_AO_GetVoltRangeInfo(void *hDevice, uint32_t nChannel, uint32_t nSampleRange, RANGE_INFO *pRangeInfo)
+{
+    CARD(hDevice);
+    if (nChannel >= AO_CHANNELS || nSampleRange >= AO_RANGES)
+        return fail(ERROR_TASK_FAIL);
+    *pRangeInfo = range_info(nSampleRange, AO_MAX_VOLTS);
+    return 1;
+}
+
+int USB3102A_AO_GetRateInfo(void *hDevice, RATE_INFO *pRateInfo)
+{
+    CARD(hDevice);
+    rate_info(pRateInfo, AO_MAX_RATE, AO_MIN_RATE);
+    return 1;
+}
+
+int USB3102A_AO_ScaleBinToVolt(RANGE_INFO *pRangeInfo, double *fVoltArray, int16_t *nBinArray, uint32_t nScaleSamps,
+                               uint32_t *pSampsScaled)
+{
+    return scale(pRangeInfo, fVoltArray, nBinArray, nScaleSamps, pSampsScaled, 1);
+}
+
+int USB3102A_AO_ScaleVoltToBin(RANGE_INFO *pRangeInfo, int16_t *nBinArray, double *fVoltArray, uint32_t nScaleSamps,
+                               uint32_t *pSampsScaled)
+{
+    return scale(pRangeInfo, fVoltArray, nBinArray, nScaleSamps, pSampsScaled, 0);
+}
+
+int USB3102A_AO_VerifyParam(void *hDevice, AO_PARAM *pAOParam)
+{
+    CARD(hDevice);
+    return !ao_check(pAOParam, 1);
+}
+
+int USB3102A_AO_LoadParam(void *hDevice, AO_PARAM *pAOParam)
+{
+    CARD(hDevice);
+    *pAOParam = c->ao_saved;
+    return 1;
+}
+
+int USB3102A_AO_SaveParam(void *hDevice, AO_PARAM *pAOParam)
+{
+    CARD(hDevice);
+    c->ao_saved = *pAOParam;
+    return 1;
+}
+
+int USB3102A_AO_ResetParam(void *hDevice, AO_PARAM *pAOParam)
+{
+    CARD(hDevice);
+    ao_defaults(&c->ao_saved);
+    *pAOParam = c->ao_saved;
     return 1;
 }

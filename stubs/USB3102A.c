@@ -36,6 +36,9 @@
 #define AO_MAX_RATE 1000000.0
 #define AO_MIN_RATE 1.0
 #define AO_MAX_VOLTS 10.0
+#define CTR_CHANNELS 2
+#define DIO_PORTS 2
+#define DIO_LINES 8
 #define DEFAULT_RATE 10000.0
 #define DEFAULT_SAMPS 1024
 
@@ -44,6 +47,7 @@ static const double ai_max_volts[AI_RANGES] = { 10.0, 5.0, 2.0, 1.0 };
 /* Values of the src/ constants that the stand-in acts on */
 enum { MODE_ONE_DEMAND = 0, MODE_FINITE = 2, MODE_CONTINUOUS = 3 };
 enum { SIGNAL_AI, SIGNAL_0V, SIGNAL_4D096V, SIGNAL_N4D096V, SIGNAL_AO0, SIGNAL_NAO0, SIGNAL_AO1, SIGNAL_NAO1 };
+enum { PULSEDIR_FALLING, PULSEDIR_RISING, PULSEDIR_CHANGE };
 enum { TASK_NONE, TASK_INIT, TASK_RUNNING };
 
 /* The structures of src/, field for field */
@@ -73,6 +77,15 @@ typedef struct {
     uint32_t nClockSource, bClockOutput, bRegenModeEn, nReserved0;
     uint32_t bDTriggerEn, nDTriggerDir, nTriggerSens, nDelaySamps, nReserved[6];
 } AO_PARAM;
+
+typedef struct {
+    uint32_t nPulseDir, bInitReset, bFullReset, nReserved[3];
+} CTR_PARAM;
+
+typedef struct {
+    uint8_t bOutputEn[DIO_LINES];
+    uint32_t nReserved[3];
+} DIO_PARAM;
 
 /* USB3102A_AI_MAIN_INFO and USB3102A_AO_MAIN_INFO */
 typedef struct {
@@ -114,6 +127,18 @@ typedef struct {
 } task;
 
 typedef struct {
+    int init, running;
+    CTR_PARAM param;
+    uint32_t count;
+} counter;
+
+typedef struct {
+    int init;
+    DIO_PARAM param;
+    uint8_t out[DIO_LINES]; /* the level last written to each output line */
+} port;
+
+typedef struct {
     int open;
     uint32_t phys;
     AI_PARAM ai_saved;
@@ -124,6 +149,8 @@ typedef struct {
     AO_PARAM ao_param;
     int16_t ao_out[AO_CHANNELS];  /* the present outputs */
     int16_t ao_last[AO_CHANNELS]; /* the last sample written to each output */
+    counter ctr[CTR_CHANNELS];
+    port dio[DIO_PORTS];
 } card;
 
 static card cards[CARD_COUNT];
@@ -755,5 +782,186 @@ int USB3102A_AO_ResetParam(void *hDevice, AO_PARAM *pAOParam)
     CARD(hDevice);
     ao_defaults(&c->ao_saved);
     *pAOParam = c->ao_saved;
+    return 1;
+}
+
+/* ---- counter ---- */
+
+/* True for a counter channel of an open card that is set up (or any channel, with any set). */
+static int ctr_ok(const card *c, uint32_t ch, int any)
+{
+    return (c && ch < CTR_CHANNELS && (any || c->ctr[ch].init)) || fail(ERROR_TASK_FAIL);
+}
+
+int USB3102A_CTR_InitTask(void *hDevice, uint32_t nChannel, CTR_PARAM *pCTRParam)
+{
+    card *c = dev(hDevice);
+    if (!ctr_ok(c, nChannel, 1) || pCTRParam->nPulseDir > PULSEDIR_CHANGE)
+        return fail(ERROR_TASK_FAIL);
+    counter *t = &c->ctr[nChannel];
+    t->param = *pCTRParam;
+    t->init = 1;
+    t->running = 0;
+    if (pCTRParam->bInitReset)
+        t->count = 0;
+    return 1;
+}
+
+int USB3102A_CTR_StartTask(void *hDevice, uint32_t nChannel)
+{
+    card *c = dev(hDevice);
+    if (!ctr_ok(c, nChannel, 0))
+        return 0;
+    c->ctr[nChannel].running = 1;
+    return 1;
+}
+
+int USB3102A_CTR_ReadCounter(void *hDevice, uint32_t nChannel, uint32_t *pCountVal)
+{
+    card *c = dev(hDevice);
+    if (!ctr_ok(c, nChannel, 0))
+        return 0;
+    *pCountVal = c->ctr[nChannel].count;
+    return 1;
+}
+
+int USB3102A_CTR_StopTask(void *hDevice, uint32_t nChannel)
+{
+    card *c = dev(hDevice);
+    if (!ctr_ok(c, nChannel, 0))
+        return 0;
+    c->ctr[nChannel].running = 0;
+    return 1;
+}
+
+int USB3102A_CTR_ReleaseTask(void *hDevice, uint32_t nChannel)
+{
+    card *c = dev(hDevice);
+    if (!ctr_ok(c, nChannel, 0))
+        return 0;
+    c->ctr[nChannel].init = c->ctr[nChannel].running = 0;
+    return 1;
+}
+
+/* ---- digital I/O ---- */
+
+/* True for a port of an open card that is set up (or any port, with any set). */
+static int port_ok(const card *c, uint32_t nPort, int any)
+{
+    return (c && nPort < DIO_PORTS && (any || c->dio[nPort].init)) || fail(ERROR_TASK_FAIL);
+}
+
+/* An output line reads what was written to it; an input line reads the same line of the other
+   port when that is an output (the ports are wired line for line), else 0. */
+static int dio_level(const card *c, uint32_t nPort, uint32_t line)
+{
+    for (uint32_t k = 0; k < DIO_PORTS; k++) {
+        const port *p = &c->dio[(nPort + k) % DIO_PORTS];
+        if (p->param.bOutputEn[line])
+            return p->out[line];
+    }
+    return 0;
+}
+
+/* Drives an output line. Line n of port 0 is wired to counter n's input, which counts its edges. */
+static void dio_drive(card *c, uint32_t nPort, uint32_t line, uint32_t value)
+{
+    int before = dio_level(c, 0, line);
+    c->dio[nPort].out[line] = value != 0;
+    int after = dio_level(c, 0, line);
+    if (line < CTR_CHANNELS && c->ctr[line].running && before != after) {
+        uint32_t dir = c->ctr[line].param.nPulseDir;
+        /* FALLING (0) counts the edges that end low, RISING (1) those that end high */
+        if (dir == PULSEDIR_CHANGE || dir == (uint32_t)after)
+            c->ctr[line].count++;
+    }
+}
+
+int USB3102A_DIO_InitTask(void *hDevice, uint32_t nPort, DIO_PARAM *pDIOParam)
+{
+    card *c = dev(hDevice);
+    if (!port_ok(c, nPort, 1))
+        return 0;
+    c->dio[nPort].param = *pDIOParam;
+    c->dio[nPort].init = 1;
+    return 1;
+}
+
+int USB3102A_DIO_GetParam(void *hDevice, uint32_t nPort, DIO_PARAM *pDIOParam)
+{
+    card *c = dev(hDevice);
+    if (!port_ok(c, nPort, 0))
+        return 0;
+    *pDIOParam = c->dio[nPort].param;
+    return 1;
+}
+
+int USB3102A_DIO_ReadPort(void *hDevice, uint32_t nPort, uint32_t *pPortData)
+{
+    card *c = dev(hDevice);
+    if (!port_ok(c, nPort, 0))
+        return 0;
+    *pPortData = 0;
+    for (uint32_t line = 0; line < DIO_LINES; line++)
+        *pPortData |= (uint32_t)dio_level(c, nPort, line) << line;
+    return 1;
+}
+
+int USB3102A_DIO_WritePort(void *hDevice, uint32_t nPort, uint32_t nPortData)
+{
+    card *c = dev(hDevice);
+    if (!port_ok(c, nPort, 0))
+        return 0;
+    for (uint32_t line = 0; line < DIO_LINES; line++)
+        if (c->dio[nPort].param.bOutputEn[line])
+            dio_drive(c, nPort, line, (nPortData >> line) & 1);
+    return 1;
+}
+
+int USB3102A_DIO_ReadLines(void *hDevice, uint32_t nPort, uint32_t *bLineDataArray)
+{
+    card *c = dev(hDevice);
+    if (!port_ok(c, nPort, 0))
+        return 0;
+    for (uint32_t line = 0; line < DIO_LINES; line++)
+        bLineDataArray[line] = dio_level(c, nPort, line);
+    return 1;
+}
+
+int USB3102A_DIO_WriteLines(void *hDevice, uint32_t nPort, uint32_t *bLineDataArray)
+{
+    card *c = dev(hDevice);
+    if (!port_ok(c, nPort, 0))
+        return 0;
+    for (uint32_t line = 0; line < DIO_LINES; line++)
+        if (c->dio[nPort].param.bOutputEn[line])
+            dio_drive(c, nPort, line, bLineDataArray[line]);
+    return 1;
+}
+
+int USB3102A_DIO_ReadLine(void *hDevice, uint32_t nPort, uint32_t nLine, uint32_t *pLineData)
+{
+    card *c = dev(hDevice);
+    if (!port_ok(c, nPort, 0) || nLine >= DIO_LINES)
+        return fail(ERROR_TASK_FAIL);
+    *pLineData = dio_level(c, nPort, nLine);
+    return 1;
+}
+
+int USB3102A_DIO_WriteLine(void *hDevice, uint32_t nPort, uint32_t nLine, uint32_t bLineData)
+{
+    card *c = dev(hDevice);
+    if (!port_ok(c, nPort, 0) || nLine >= DIO_LINES || !c->dio[nPort].param.bOutputEn[nLine])
+        return fail(ERROR_TASK_FAIL);
+    dio_drive(c, nPort, nLine, bLineData);
+    return 1;
+}
+
+int USB3102A_DIO_ReleaseTask(void *hDevice, uint32_t nPort)
+{
+    card *c = dev(hDevice);
+    if (!port_ok(c, nPort, 0))
+        return 0;
+    memset(&c->dio[nPort], 0, sizeof c->dio[nPort]);
     return 1;
 }

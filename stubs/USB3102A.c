@@ -6,11 +6,17 @@
  * sets errno to an ERROR_* value, which .NET hands on as Marshal.GetLastWin32Error().
  */
 #include <errno.h>
+#include <fcntl.h>
 #include <math.h>
 #include <stddef.h>
 #include <stdint.h>
 #include <stdio.h>
 #include <string.h>
+#include <sys/ioctl.h>
+#include <sys/stat.h>
+#include <sys/statvfs.h>
+#include <time.h>
+#include <unistd.h>
 
 #define ERROR_NO_AVAILABLE_SAMPS ((int)0xE0000001)
 #define ERROR_TASK_FAIL ((int)0xE0000002)
@@ -19,6 +25,11 @@
 /* The stand-in's own figures */
 #define CARD_COUNT 2
 #define USB_SPEED_HIGH 2
+#define DLL_VERSION 0x01000000
+#define DRIVER_VERSION 0x01000000
+#define FIRMWARE_VERSION 0x00010000
+#define SERIAL_NUM_BASE 31020000
+#define POWER_MODE 0
 #define CODE_COUNT 65536
 #define CODE_MAX 32767
 #define CODE_MIN (-32768)
@@ -48,6 +59,8 @@ static const double ai_max_volts[AI_RANGES] = { 10.0, 5.0, 2.0, 1.0 };
 enum { MODE_ONE_DEMAND = 0, MODE_FINITE = 2, MODE_CONTINUOUS = 3 };
 enum { SIGNAL_AI, SIGNAL_0V, SIGNAL_4D096V, SIGNAL_N4D096V, SIGNAL_AO0, SIGNAL_NAO0, SIGNAL_AO1, SIGNAL_NAO1 };
 enum { PULSEDIR_FALLING, PULSEDIR_RISING, PULSEDIR_CHANGE };
+enum { FILE_CREATE_NEW = 1, FILE_OPEN_ALWAYS = 4 };
+enum { UNIT_NS, UNIT_D = 6, UNIT_AUTO };
 enum { TASK_NONE, TASK_INIT, TASK_RUNNING };
 
 /* The structures of src/, field for field */
@@ -140,7 +153,8 @@ typedef struct {
 
 typedef struct {
     int open;
-    uint32_t phys;
+    uint32_t phys, user_pid;
+    int32_t ai_caled, ao_caled;
     AI_PARAM ai_saved;
     AO_PARAM ao_saved;
     /* From here on, all is cleared when the card is opened. */
@@ -964,4 +978,200 @@ int USB3102A_DIO_ReleaseTask(void *hDevice, uint32_t nPort)
         return 0;
     memset(&c->dio[nPort], 0, sizeof c->dio[nPort]);
     return 1;
+}
+
+/* ---- identity and setup ---- */
+
+int USB3102A_DEV_ConfigDialog(void *hDevice)
+{
+    CARD(hDevice);
+    return 1; /* no window here: there is nothing more to set up */
+}
+
+int USB3102A_DEV_Find(int32_t *bLgcIdxList, int32_t *bPhysIdxList, int32_t *bUsedList, uint32_t nDemandCnt,
+                      uint32_t *pFoundCnt)
+{
+    uint32_t n = nDemandCnt < CARD_COUNT ? nDemandCnt : CARD_COUNT;
+    for (uint32_t i = 0; i < n; i++) {
+        bLgcIdxList[i] = i;
+        bPhysIdxList[i] = cards[i].phys;
+        bUsedList[i] = cards[i].open;
+    }
+    *pFoundCnt = n;
+    return 1;
+}
+
+int USB3102A_AI_IsCaled(void *hDevice, int32_t *pCaled)
+{
+    CARD(hDevice);
+    *pCaled = c->ai_caled;
+    return 1;
+}
+
+int USB3102A_AI_SelfCal(void *hDevice)
+{
+    CARD(hDevice);
+    c->ai_caled = 1;
+    return 1;
+}
+
+int USB3102A_AO_IsCaled(void *hDevice, int32_t *pCaled)
+{
+    CARD(hDevice);
+    *pCaled = c->ao_caled;
+    return 1;
+}
+
+int USB3102A_AO_SelfCal(void *hDevice)
+{
+    CARD(hDevice);
+    c->ao_caled = 1;
+    return 1;
+}
+
+int USB3102A_DEV_GetPhysIdx(void *hDevice, uint32_t *pPhysIdx)
+{
+    CARD(hDevice);
+    *pPhysIdx = c->phys;
+    return 1;
+}
+
+int USB3102A_DEV_SetPhysIdx(void *hDevice, uint32_t nPhysIdx)
+{
+    CARD(hDevice);
+    for (int i = 0; i < CARD_COUNT; i++)
+        if (&cards[i] != c && cards[i].phys == nPhysIdx)
+            return fail(ERROR_TASK_FAIL);
+    c->phys = nPhysIdx;
+    return 1;
+}
+
+int USB3102A_DEV_GetVersion(void *hDevice, uint32_t *pDllVer, uint32_t *pDriverVer, uint32_t *pFirmwareVer)
+{
+    CARD(hDevice);
+    *pDllVer = DLL_VERSION;
+    *pDriverVer = DRIVER_VERSION;
+    *pFirmwareVer = FIRMWARE_VERSION;
+    return 1;
+}
+
+int USB3102A_DEV_GetSerialNum(void *hDevice, uint32_t *pSerialNum)
+{
+    CARD(hDevice);
+    *pSerialNum = SERIAL_NUM_BASE + (uint32_t)(c - cards);
+    return 1;
+}
+
+int USB3102A_DEV_GetUserPID(void *hDevice, uint32_t *pUserPID)
+{
+    CARD(hDevice);
+    *pUserPID = c->user_pid;
+    return 1;
+}
+
+int USB3102A_DEV_SetUserPID(void *hDevice, uint32_t nUserPID)
+{
+    CARD(hDevice);
+    c->user_pid = nUserPID;
+    return 1;
+}
+
+int USB3102A_DEV_GetPowerMode(void *hDevice, uint32_t *pPowerMode)
+{
+    CARD(hDevice);
+    *pPowerMode = POWER_MODE;
+    return 1;
+}
+
+/* ---- files: a handle is the file descriptor plus one, so that 0 stands for failure ---- */
+
+void *USB3102A_FILE_Create(char **strFileName, int32_t nOptMode)
+{
+    static const int flags[] = { 0, O_CREAT | O_EXCL, O_CREAT | O_TRUNC, 0, O_CREAT };
+    int fd = nOptMode >= FILE_CREATE_NEW && nOptMode <= FILE_OPEN_ALWAYS ? open(*strFileName, O_RDWR | flags[nOptMode], 0666) : -1;
+    if (fd < 0)
+        fail(ERROR_TASK_FAIL);
+    return (void *)(intptr_t)(fd + 1);
+}
+
+static int fd_of(void *hFile)
+{
+    return (int)(intptr_t)hFile - 1;
+}
+
+uint32_t USB3102A_FILE_Read(void *hFile, void **pDataBuffer, uint32_t nSizeBytes)
+{
+    ssize_t n = read(fd_of(hFile), *pDataBuffer, nSizeBytes);
+    return n < 0 ? (uint32_t)fail(ERROR_TASK_FAIL) : (uint32_t)n;
+}
+
+uint32_t USB3102A_FILE_Write(void *hFile, void **pDataBuffer, uint32_t nSizeBytes)
+{
+    ssize_t n = write(fd_of(hFile), *pDataBuffer, nSizeBytes);
+    return n < 0 ? (uint32_t)fail(ERROR_TASK_FAIL) : (uint32_t)n;
+}
+
+uint64_t USB3102A_FILE_GetLength(void *hFile)
+{
+    struct stat st;
+    return fstat(fd_of(hFile), &st) ? (uint64_t)fail(ERROR_TASK_FAIL) : (uint64_t)st.st_size;
+}
+
+int USB3102A_FILE_SetOffset(void *hFile, int64_t nOffsetBytes, int32_t nBaseMode)
+{
+    static const int whence[] = { SEEK_SET, SEEK_CUR, SEEK_END }; /* BEGIN, CURRENT, END */
+    if (nBaseMode < 0 || nBaseMode > 2 || lseek(fd_of(hFile), nOffsetBytes, whence[nBaseMode]) < 0)
+        return fail(ERROR_TASK_FAIL);
+    return 1;
+}
+
+uint64_t USB3102A_FILE_GetDiskFreeBytes(char **strDiskName)
+{
+    struct statvfs fs;
+    return statvfs(*strDiskName, &fs) ? (uint64_t)fail(ERROR_TASK_FAIL) : (uint64_t)fs.f_bavail * fs.f_frsize;
+}
+
+int USB3102A_FILE_Release(void *hFile)
+{
+    return close(fd_of(hFile)) ? fail(ERROR_TASK_FAIL) : 1;
+}
+
+/* ---- aux ---- */
+
+int USB3102A_AUX_kbhit(void)
+{
+    int waiting = 0;
+    return ioctl(STDIN_FILENO, FIONREAD, &waiting) == 0 && waiting > 0;
+}
+
+uint8_t USB3102A_AUX_getch(void)
+{
+    uint8_t ch = 0;
+    return read(STDIN_FILENO, &ch, 1) == 1 ? ch : 0;
+}
+
+int USB3102A_AUX_DelayTime(uint32_t nMicrosecond)
+{
+    struct timespec left = { nMicrosecond / 1000000, (long)(nMicrosecond % 1000000) * 1000 };
+    while (nanosleep(&left, &left) && errno == EINTR)
+        ;
+    return 1;
+}
+
+/* The monotonic clock in the asked unit; AUTO picks the largest unit that it counts at least one of. */
+double USB3102A_AUX_GetCPUTime(int32_t nUnitType, int32_t *pRetUnitType, uint8_t *strUnitType)
+{
+    static const double unit_ns[] = { 1, 1e3, 1e6, 1e9, 60e9, 3600e9, 86400e9 };
+    static const char *const names[] = { "ns", "us", "ms", "s", "m", "h", "d" };
+    struct timespec now;
+    clock_gettime(CLOCK_MONOTONIC, &now);
+    double ns = now.tv_sec * 1e9 + now.tv_nsec;
+    if (nUnitType == UNIT_AUTO)
+        for (nUnitType = UNIT_D; nUnitType > UNIT_NS && ns < unit_ns[nUnitType]; nUnitType--)
+            ;
+    else if (nUnitType < UNIT_NS || nUnitType > UNIT_D)
+        return fail(ERROR_TASK_FAIL);
+    *pRetUnitType = nUnitType;
+    strcpy((char *)strUnitType, names[nUnitType]);
+    return ns / unit_ns[nUnitType];
 }

@@ -3,7 +3,7 @@
 ''' up at that call rather than at startup. Boolean results are marshaled from a four-byte Win32
 ''' BOOL, so True stands for any nonzero return from the driver.
 ''' </summary>
-Module USB3102A_64
+Public Module USB3102A_64
 
     ' #### DEVICES, CHANNELS, PORTS ####
     Public Const USB3102A_AI_MAX_CHANNELS As Int32 = 16

@@ -19,7 +19,7 @@ Public Class AnalogInputTests
         Return p
     End Function
 
-    Friend Shared Function Description(r As USB3102A_AI_VOLT_RANGE_INFO) As String
+    Private Shared Function Description(r As USB3102A_AI_VOLT_RANGE_INFO) As String
         Dim bytes = {r.strDesc0, r.strDesc1, r.strDesc2, r.strDesc3, r.strDesc4, r.strDesc5, r.strDesc6, r.strDesc7,
                      r.strDesc8, r.strDesc9, r.strDesc10, r.strDesc11, r.strDesc12, r.strDesc13, r.strDesc14, r.strDesc15}
         Return Encoding.ASCII.GetString(bytes).TrimEnd(ChrW(0))

@@ -737,7 +737,7 @@ Friend Module USB3102A
     '*         : pSampsScaled - Pointer to value of samples have done scale
     '*         : A call returns TRUE on success, FALSE on failure
     '* Purpose : Scale analog binary to volt data
-    Public Declare Function USB3102A_AI_ScaleBinToVolt Lib "USB3102A.dll" (ByRef pRangeInfo As USB3102A_AI_VOLT_RANGE_INFO, pGainInfo As IntPtr, ByVal fVoltArray As Double(), ByRef nBinArray As Short, ByVal nScaleSamps As UInteger, ByRef pSampsScaled As UInteger) As Boolean
+    Public Declare Function USB3102A_AI_ScaleBinToVolt Lib "USB3102A.dll" (ByRef pRangeInfo As USB3102A_AI_VOLT_RANGE_INFO, pGainInfo As IntPtr, ByVal fVoltArray As Double(), ByVal nBinArray As Short(), ByVal nScaleSamps As UInteger, ByRef pSampsScaled As UInteger) As Boolean
 
     '* Function 19
     '* Name    : USB3102A_AI_ScaleVoltToBin

@@ -62,16 +62,16 @@ Module USB3102ARSV
  ''' nOptMode takes one of the FILE_OPTMODE constants. The returned IntPtr is the handle used by
  ''' the other FILE functions and is passed to FILE_Release when done.
  ''' </summary>
- Public Declare Function USB3102A_FILE_Create Lib "USB3102A.dll" (ByRef strFileName As String, ByVal nOptMode As Integer) As IntPtr
- Public Declare Function USB3102A_FILE_Read Lib "USB3102A.dll" (ByVal hFile As IntPtr, ByRef pDataBuffer As IntPtr, ByVal nSizeBytes As UInteger) As UInteger
- Public Declare Function USB3102A_FILE_Write Lib "USB3102A.dll" (ByVal hFile As IntPtr, ByRef pDataBuffer As IntPtr, ByVal nSizeBytes As UInteger) As UInteger
+ Public Declare Function USB3102A_FILE_Create Lib "USB3102A.dll" (<MarshalAs(UnmanagedType.LPStr)> ByVal strFileName As String, ByVal nOptMode As Integer) As IntPtr
+ Public Declare Function USB3102A_FILE_Read Lib "USB3102A.dll" (ByVal hFile As IntPtr, ByVal pDataBuffer As IntPtr, ByVal nSizeBytes As UInteger) As UInteger
+ Public Declare Function USB3102A_FILE_Write Lib "USB3102A.dll" (ByVal hFile As IntPtr, ByVal pDataBuffer As IntPtr, ByVal nSizeBytes As UInteger) As UInteger
  Public Declare Function USB3102A_FILE_GetLength Lib "USB3102A.dll" (ByVal hFile As IntPtr) As ULong
  ''' <summary>
  ''' nBaseMode takes one of the FILE_BASEMODE constants. Long and ULong here are 64-bit, matching
  ''' the file length type.
  ''' </summary>
  Public Declare Function USB3102A_FILE_SetOffset Lib "USB3102A.dll" (ByVal hFile As IntPtr, ByVal nOffsetBytes As Long, ByVal nBaseMode As Integer) As Boolean
- Public Declare Function USB3102A_FILE_GetDiskFreeBytes Lib "USB3102A.dll" (ByRef strDiskName As String) As ULong
+ Public Declare Function USB3102A_FILE_GetDiskFreeBytes Lib "USB3102A.dll" (<MarshalAs(UnmanagedType.LPStr)> ByVal strDiskName As String) As ULong
  Public Declare Function USB3102A_FILE_Release Lib "USB3102A.dll" (ByVal hFile As IntPtr) As Boolean
 
  Public Declare Function USB3102A_AUX_kbhit Lib "USB3102A.dll" () As Boolean

@@ -226,7 +226,7 @@ Public Module USB3102A_64
         ByRef pRangeInfo As USB3102A_AI_VOLT_RANGE_INFO,
         ByVal pGainInfo As IntPtr,
         ByVal fVoltArray As Double(),
-        ByRef nBinArray As Int16,
+        ByVal nBinArray As Int16(),
         ByVal nScaleSamps As UInt32,
         ByRef pSampsScaled As UInt32
         ) As Boolean

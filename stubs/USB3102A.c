@@ -1085,10 +1085,10 @@ int USB3102A_DEV_GetPowerMode(void *hDevice, uint32_t *pPowerMode)
 
 /* ---- files: a handle is the file descriptor plus one, so that 0 stands for failure ---- */
 
-void *USB3102A_FILE_Create(char **strFileName, int32_t nOptMode)
+void *USB3102A_FILE_Create(char *strFileName, int32_t nOptMode)
 {
     static const int flags[] = { 0, O_CREAT | O_EXCL, O_CREAT | O_TRUNC, 0, O_CREAT };
-    int fd = nOptMode >= FILE_CREATE_NEW && nOptMode <= FILE_OPEN_ALWAYS ? open(*strFileName, O_RDWR | flags[nOptMode], 0666) : -1;
+    int fd = nOptMode >= FILE_CREATE_NEW && nOptMode <= FILE_OPEN_ALWAYS ? open(strFileName, O_RDWR | flags[nOptMode], 0666) : -1;
     if (fd < 0)
         fail(ERROR_TASK_FAIL);
     return (void *)(intptr_t)(fd + 1);
@@ -1099,15 +1099,15 @@ static int fd_of(void *hFile)
     return (int)(intptr_t)hFile - 1;
 }
 
-uint32_t USB3102A_FILE_Read(void *hFile, void **pDataBuffer, uint32_t nSizeBytes)
+uint32_t USB3102A_FILE_Read(void *hFile, void *pDataBuffer, uint32_t nSizeBytes)
 {
-    ssize_t n = read(fd_of(hFile), *pDataBuffer, nSizeBytes);
+    ssize_t n = read(fd_of(hFile), pDataBuffer, nSizeBytes);
     return n < 0 ? (uint32_t)fail(ERROR_TASK_FAIL) : (uint32_t)n;
 }
 
-uint32_t USB3102A_FILE_Write(void *hFile, void **pDataBuffer, uint32_t nSizeBytes)
+uint32_t USB3102A_FILE_Write(void *hFile, void *pDataBuffer, uint32_t nSizeBytes)
 {
-    ssize_t n = write(fd_of(hFile), *pDataBuffer, nSizeBytes);
+    ssize_t n = write(fd_of(hFile), pDataBuffer, nSizeBytes);
     return n < 0 ? (uint32_t)fail(ERROR_TASK_FAIL) : (uint32_t)n;
 }
 
@@ -1125,10 +1125,10 @@ int USB3102A_FILE_SetOffset(void *hFile, int64_t nOffsetBytes, int32_t nBaseMode
     return 1;
 }
 
-uint64_t USB3102A_FILE_GetDiskFreeBytes(char **strDiskName)
+uint64_t USB3102A_FILE_GetDiskFreeBytes(char *strDiskName)
 {
     struct statvfs fs;
-    return statvfs(*strDiskName, &fs) ? (uint64_t)fail(ERROR_TASK_FAIL) : (uint64_t)fs.f_bavail * fs.f_frsize;
+    return statvfs(strDiskName, &fs) ? (uint64_t)fail(ERROR_TASK_FAIL) : (uint64_t)fs.f_bavail * fs.f_frsize;
 }
 
 int USB3102A_FILE_Release(void *hFile)

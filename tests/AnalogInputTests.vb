@@ -93,7 +93,7 @@ Public Class AnalogInputTests
         Assert.True(USB3102A_AI_ScaleVoltToBin(range, IntPtr.Zero, codes, volts, 4, scaled))
         Assert.Equal(4UI, scaled)
         Assert.Equal(32767S, codes(3))
-        Assert.True(USB3102A_AI_ScaleBinToVolt(range, IntPtr.Zero, back, codes(0), 4, scaled))
+        Assert.True(USB3102A_AI_ScaleBinToVolt(range, IntPtr.Zero, back, codes, 4, scaled))
         For i = 0 To 2
             Assert.Equal(volts(i), back(i), 3)
         Next
